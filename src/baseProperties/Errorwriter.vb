@@ -1,0 +1,18 @@
+' Renders a message in red 12-point Courier New at the top left of a white 400 by 100 bitmap, then
+' disposes its graphics and brush and returns the bitmap.
+Imports System.Drawing
+Namespace baseProperties
+Friend Class ErrorWriter
+    Public Function WriteErrorToBitmap(ByVal ErrorMsg As String) As Bitmap
+        Dim ErrBmp As New Bitmap(400, 100, Drawing.Imaging.PixelFormat.Format64bppPArgb)
+        Dim g As Graphics = Graphics.FromImage(ErrBmp)
+        Dim bc As New SolidBrush(Color.Red)
+
+        g.Clear(Color.White)
+        g.DrawString(ErrorMsg, New Font("courier New", 12, System.Drawing.FontStyle.Regular), bc, 0, 0)
+        g.Dispose()
+        bc.Dispose()
+        Return ErrBmp
+    End Function
+End Class
+End Namespace
