@@ -1,4 +1,4 @@
-' Renders a bar chart into a 16-bit bitmap from chart settings and an array of bars. Draw enlarges
+' Renders a bar chart into a 24-bit bitmap from chart settings and an array of bars. Draw enlarges
 ' the canvas for the key and fills in the statistics if needed. It then calls a background routine
 ' that rounds Max through getMathInfo, draws labelled gridlines and returns the plot rectangle.
 ' The matching bar routine scales each bar against that rounded Max inside the rectangle, and a
@@ -44,7 +44,7 @@ Public Class BuildChart
         End If
         ' The bitmap takes this enlarged size, but the background routines plot only within
         ' BarChart.Width by Height, leaving the extra strip for the key.
-        Dim theBitmap As New Bitmap(chartWidth, chartHeight, PixelFormat.Format16bppRgb555)
+        Dim theBitmap As New Bitmap(chartWidth, chartHeight, PixelFormat.Format24bppRgb)
         'Get Max/Min/Total
         Dim vTicks As Single
         Dim bc As BarChunkProperties

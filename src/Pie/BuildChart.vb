@@ -19,12 +19,12 @@ Namespace Pie
             ' 100x100 pie with 4 slices at size 8 gives 295 by 192. No legend adds 25 by 100.
             If PieChart.DisplayKey Then
                 If PieChart.KeyLocation = baseProperties.Location.Right Then
-                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 300, Integer), CType(PieChart.Height + 50, Integer), Imaging.PixelFormat.Format16bppRgb555)
+                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 300, Integer), CType(PieChart.Height + 50, Integer), Imaging.PixelFormat.Format24bppRgb)
                 ElseIf PieChart.KeyLocation = baseProperties.Location.bottom Then
-                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 195, Integer), CType(PieChart.Height + (PiePieces.Length * (PieChart.KeyFontSize + 15)), Integer), Imaging.PixelFormat.Format16bppRgb555)
+                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 195, Integer), CType(PieChart.Height + (PiePieces.Length * (PieChart.KeyFontSize + 15)), Integer), Imaging.PixelFormat.Format24bppRgb)
                 End If
             Else
-                Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 25, Integer), CType(PieChart.Height + 100, Integer), Imaging.PixelFormat.Format16bppRgb555)
+                Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 25, Integer), CType(PieChart.Height + 100, Integer), Imaging.PixelFormat.Format24bppRgb)
             End If
             Dim Canvas As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Bmap)
 

@@ -4,7 +4,7 @@ Imports System.Drawing
 Namespace baseProperties
 Friend Class ErrorWriter
     Public Function WriteErrorToBitmap(ByVal ErrorMsg As String) As Bitmap
-        Dim ErrBmp As New Bitmap(400, 100, Drawing.Imaging.PixelFormat.Format64bppPArgb)
+        Dim ErrBmp As New Bitmap(400, 100, Drawing.Imaging.PixelFormat.Format24bppRgb)
         Dim g As Graphics = Graphics.FromImage(ErrBmp)
         Dim bc As New SolidBrush(Color.Red)
 
