@@ -1,4 +1,4 @@
-' Example start of the Graphing library: draws bar and pie charts into files in the folder
+' Example start of the Graphing library: draws bar, pie and time-line charts into files in the folder
 ' given on the command line (the current folder by default) and prints each file it wrote.
 
 Module Program
@@ -44,6 +44,43 @@ Module Program
             jpeg.Draw(s)
         End Using
         Console.WriteLine(Path.Combine(Folder, "pie.jpg"))
+
+        Dim week As New TimeLine.TimeLine
+        Fill(week, Color.Black, {"Mon", "Tue", "Wed", "Thu", "Fri"}, {12, 30, 24, 47, 38})
+        week.ChartBaseProperties.Title = "Visits"
+        week.ChartBaseProperties.DisplayKey = True
+        Save(week.Draw(), "timeline.png")
+
+        Dim lines As New TimeLine.TimeLineCollection
+        Fill(lines.TimeLine, Color.Red, {"North"}, {12, 30, 24, 47, 38})
+        lines.TimeLine.AddTimeLine()
+        Fill(lines.TimeLine, Color.Blue, {"South"}, {20, 18, 35, 29, 44})
+        lines.TimeLine.AddTimeLine()
+        Fill(lines.TimeLine, Color.Green, {"East"}, {5, 14, 9, 22, 31})
+        lines.TimeLine.AddTimeLine()
+        With lines.ChartBaseProperties
+            .Title = "Visits by site"
+            .LineType = BarTypes.Horizontal
+            .LineWidth = 2
+            .DisplayKey = True
+            .KeyLocation = Location.bottom
+            .BoxAroundKey = True
+        End With
+        Save(lines.Draw(), "timelines.png")
+        Using s As FileStream = File.Create(Path.Combine(Folder, "timelines.gif"))
+            lines.Draw(s)
+        End Using
+        Console.WriteLine(Path.Combine(Folder, "timelines.gif"))
+    End Sub
+
+    ' Fills a line through its staging LineChunk, naming the points from names in turn.
+    Private Sub Fill(ByVal line As TimeLine.TimeLine, ByVal lineColor As Color, ByVal names() As String, ByVal values() As Integer)
+        line.Color = lineColor
+        For i As Integer = 0 To values.Length - 1
+            line.LineChunk.KeyName = names(i Mod names.Length)
+            line.LineChunk.Value = values(i)
+            line.LineChunk.AddTimeChunk()
+        Next
     End Sub
 
     Private Function Sales() As Bar.BarChunkCollection

@@ -96,7 +96,7 @@ Public Class BuildChart
         bm.Dispose()
         Return Nothing
     End Function
-    Protected Sub BuildRightKey(ByRef g As System.Drawing.Graphics, ByVal ChartRectangle As Rectangle, ByVal BarLine() As BarChunkProperties, ByVal BarChart As ChartBaseProperties, ByVal imgWidth As Integer)
+    Protected Friend Sub BuildRightKey(ByRef g As System.Drawing.Graphics, ByVal ChartRectangle As Rectangle, ByVal BarLine() As BarChunkProperties, ByVal BarChart As ChartBaseProperties, ByVal imgWidth As Integer)
 
         ' With a 450-pixel canvas and the 260-pixel plot starting at x 20, KeyWidth is 450 − 300 =
         ' 150 and x is 295, so the box ends 5 px inside the right edge. Its height allows
@@ -141,7 +141,7 @@ Public Class BuildChart
         Next
 
     End Sub
-    Protected Sub BuildBottomKey(ByRef g As System.Drawing.Graphics, ByVal ChartRectangle As Rectangle, ByVal BarLine() As BarChunkProperties, ByVal BarChart As ChartBaseProperties, ByVal imgHeight As Integer)
+    Protected Friend Sub BuildBottomKey(ByRef g As System.Drawing.Graphics, ByVal ChartRectangle As Rectangle, ByVal BarLine() As BarChunkProperties, ByVal BarChart As ChartBaseProperties, ByVal imgHeight As Integer)
 
         Dim KeyWidth As Integer = ChartRectangle.Width
         ' For vertical bars at the defaults with four bars, the plot ends at y 239, so the key
@@ -239,7 +239,7 @@ Public Class BuildChart
     ''' The rectangle takes BackTop as its x and BackLeft as its y, so at 300 by 250 it is 20, 10,
     ''' 260, 229, ending at x 280 and y 239.
     ''' </summary>
-    Protected Function VerticalBackGround(ByRef g As System.Drawing.Graphics, ByVal gWidth As Single, ByVal gHeight As Single, ByRef steps As Single, ByRef BarChart As ChartBaseProperties) As Rectangle
+    Protected Friend Function VerticalBackGround(ByRef g As System.Drawing.Graphics, ByVal gWidth As Single, ByVal gHeight As Single, ByRef steps As Single, ByRef BarChart As ChartBaseProperties) As Rectangle
         Dim BackHeight, BackWidth As Integer
         Dim iCount As Integer
         Dim LineCount As Integer = 0
@@ -306,7 +306,7 @@ Public Class BuildChart
     ''' Here the rectangle sits at x 20, y 12, and getMathInfo runs after it is built; the step is a
     ''' tenth of the plot width, 26 px by default.
     ''' </summary>
-    Protected Function HorizontalBackGround(ByRef g As System.Drawing.Graphics, ByVal gWidth As Single, ByVal gHeight As Single, ByRef steps As Single, ByRef BarChart As ChartBaseProperties) As Rectangle
+    Protected Friend Function HorizontalBackGround(ByRef g As System.Drawing.Graphics, ByVal gWidth As Single, ByVal gHeight As Single, ByRef steps As Single, ByRef BarChart As ChartBaseProperties) As Rectangle
         Dim BackHeight, BackWidth As Integer
         Dim iCount As Integer
         Dim LineCount As Integer = 0

@@ -256,18 +256,189 @@ Namespace TimeLine
 
     End Class
 
+    ''' <summary>
+    ''' Renders time lines from chart settings and chunk arrays. The settings are mirrored into a
+    ''' bar chart's settings, so that the bar builder's background routine rounds Max through
+    ''' getMathInfo and draws the labelled gridlines, and its key routines draw the title and key.
+    ''' The lines themselves are drawn here, point to point, against the rounded Max. Max, Min,
+    ''' Total, BarTicks, Divisor, Multiplier and ValueTicks are written back into the caller's
+    ''' settings during a draw.
+    ''' </summary>
     Public Class BuildChart
         Public Sub New()
         End Sub
 
+        ''' <summary>
+        ''' Draws every line on one scale, each in its own Color. The key has a row per line, a
+        ''' swatch in the line's Color labelled with its chunks' distinct KeyNames, in the style of
+        ''' its first chunk.
+        ''' </summary>
         Public Function Draw(ByVal LineChart As Graphing.TimeLine.ChartBaseProperties, ByVal TimeLine() As Graphing.TimeLine.TimeLine) As System.Drawing.Image
+            Dim Lines(TimeLine.Length - 1)() As TimeChunkProperties
+            Dim LineColors(TimeLine.Length - 1) As Color
+            Dim Key(TimeLine.Length - 1) As Bar.BarChunkProperties
+            For i As Integer = 0 To TimeLine.Length - 1
+                Lines(i) = TimeLine(i).a
+                LineColors(i) = TimeLine(i).Color
+                Key(i) = KeyRow(TimeLine(i).Color, String.Join(", ", Lines(i).Select(Function(tc) tc.KeyName).Distinct()), Lines(i)(0).FontStyle)
+            Next
+            Return DrawLines(LineChart, Lines, LineColors, Key)
         End Function
+        ''' <summary>
+        ''' Saves the chart as a GIF into the caller's stream and disposes the bitmap, so this
+        ''' overload always returns Nothing.
+        ''' </summary>
         Public Function Draw(ByVal LineChart As Graphing.TimeLine.ChartBaseProperties, ByVal TimeLine() As Graphing.TimeLine.TimeLine, ByVal retStream As Stream) As Object
+            Dim bm As Bitmap = CType(Draw(LineChart, TimeLine), Bitmap)
+            bm.Save(retStream, ImageFormat.Gif)
+            bm.Dispose()
+            Return Nothing
         End Function
+        ''' <summary>
+        ''' Draws the chunks as one line in black, the TimeLine.Color default, since this overload
+        ''' gets only the chunks. The key has a row per chunk, its KeyName in its FontStyle.
+        ''' </summary>
         Public Function Draw(ByVal LineChart As Graphing.TimeLine.ChartBaseProperties, ByVal TimeChunks() As Graphing.TimeLine.TimeChunkProperties) As System.Drawing.Image
+            Dim Key(TimeChunks.Length - 1) As Bar.BarChunkProperties
+            For i As Integer = 0 To TimeChunks.Length - 1
+                Key(i) = KeyRow(Color.Black, TimeChunks(i).KeyName, TimeChunks(i).FontStyle)
+            Next
+            Return DrawLines(LineChart, New TimeChunkProperties()() {TimeChunks}, New Color() {Color.Black}, Key)
         End Function
         Public Function Draw(ByVal LineChart As Graphing.TimeLine.ChartBaseProperties, ByVal TimeChunks() As Graphing.TimeLine.TimeChunkProperties, ByVal retStream As Stream) As Object
+            Dim bm As Bitmap = CType(Draw(LineChart, TimeChunks), Bitmap)
+            bm.Save(retStream, ImageFormat.Gif)
+            bm.Dispose()
+            Return Nothing
         End Function
+
+        Private Function KeyRow(ByVal RowColor As Color, ByVal KeyName As String, ByVal RowStyle As FontStyle) As Bar.BarChunkProperties
+            Dim Row As New Bar.BarChunkProperties
+            Row.Color = RowColor
+            Row.KeyName = KeyName
+            Row.FontStyle = RowStyle
+            Return Row
+        End Function
+
+        Private Function DrawLines(ByVal LineChart As ChartBaseProperties, ByVal Lines()() As TimeChunkProperties, ByVal LineColors() As Color, ByVal Key() As Bar.BarChunkProperties) As Image
+
+            ' Max, Min, Total and BarTicks are gathered afresh on every draw, over all the lines, so
+            ' they share one scale; BarTicks is the longest line's point count.
+            LineChart.Max = 0
+            LineChart.Min = 0
+            LineChart.Total = 0
+            LineChart.BarTicks = 0
+            For Each Line As TimeChunkProperties() In Lines
+                If Line.Length > LineChart.BarTicks Then LineChart.BarTicks = Line.Length
+                For Each tc As TimeChunkProperties In Line
+                    LineChart.Total += CLng(tc.Value)
+                    If tc.Value > LineChart.Max Then LineChart.Max = CLng(tc.Value)
+                    If tc.Value < LineChart.Min Or LineChart.Min = 0 Then LineChart.Min = CLng(tc.Value)
+                Next
+            Next
+
+            Dim BarChart As New Bar.ChartBaseProperties
+            With BarChart
+                .Width = LineChart.Width
+                .Height = LineChart.Height
+                .bgColor = LineChart.bgColor
+                .DisplayKey = LineChart.DisplayKey
+                .Title = LineChart.Title
+                .TitleColor = LineChart.TitleColor
+                .TitleFontName = LineChart.TitleFontName
+                .TitleFontSize = LineChart.TitleFontSize
+                .TitleFontStyle = LineChart.TitleFontStyle
+                .KeyLocation = LineChart.KeyLocation
+                .KeyFontSize = LineChart.KeyFontSize
+                .KeyFontName = LineChart.KeyFontName
+                .BoxAroundKey = LineChart.BoxAroundKey
+                .Max = LineChart.Max
+            End With
+
+            ' The canvas grows for the key as a bar chart's does, a key row standing for a bar: at
+            ' the default 300 by 250 with key size 8, three rows give 300 by 319 for a bottom key
+            ' and 450 by 277 for a right key.
+            Dim chartHeight As Integer = LineChart.Height
+            Dim chartWidth As Integer = LineChart.Width
+            If LineChart.DisplayKey = True Then
+                If LineChart.KeyLocation = baseProperties.Location.bottom Then
+                    chartHeight = LineChart.Height + (Key.Length * (LineChart.KeyFontSize + 15))
+                ElseIf LineChart.KeyLocation = baseProperties.Location.Right Then
+                    chartHeight = LineChart.Height + (Key.Length * (LineChart.KeyFontSize + 1))
+                    chartWidth = CInt(LineChart.Width + (LineChart.Width / 2))
+                End If
+            End If
+            Dim theBitmap As New Bitmap(chartWidth, chartHeight, PixelFormat.Format24bppRgb)
+            Dim g As Graphics = Graphics.FromImage(theBitmap)
+            g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+            g.Clear(LineChart.bgColor)
+
+            ' The background must run before the lines: its getMathInfo call rounds Max, and the
+            ' lines scale against that Max and the rectangle it returns.
+            Dim BarBuilder As New Bar.BuildChart
+            Dim vTicks As Single
+            Dim chartRect As Rectangle
+            If LineChart.LineType = baseProperties.BarTypes.Vertical Then
+                chartRect = BarBuilder.VerticalBackGround(g, BarChart.Width, BarChart.Height, vTicks, BarChart)
+            Else
+                chartRect = BarBuilder.HorizontalBackGround(g, BarChart.Width, BarChart.Height, vTicks, BarChart)
+            End If
+            LineChart.Max = BarChart.Max
+            LineChart.Divisor = BarChart.Divisor
+            LineChart.Multiplier = BarChart.Multiplier
+            LineChart.ValueTicks = CInt(vTicks)
+
+            For i As Integer = 0 To Lines.Length - 1
+                DrawLine(g, chartRect, LineChart, Lines(i), LineColors(i))
+            Next
+            If LineChart.DisplayKey = True Then
+                If LineChart.KeyLocation = baseProperties.Location.Right Then
+                    BarBuilder.BuildRightKey(g, chartRect, Key, BarChart, chartWidth)
+                Else
+                    BarBuilder.BuildBottomKey(g, chartRect, Key, BarChart, chartHeight)
+                End If
+            End If
+            g.Dispose()
+            Return theBitmap
+
+        End Function
+
+        ''' <summary>
+        ''' Each point sits in the middle of its slot along the time axis, one slot per BarTick: at
+        ''' the default size with five points, Vertical puts them at x 46, 98, 150, 202 and 254,
+        ''' each raised by its share of the rounded Max, so a value of Max meets the plot's top.
+        ''' Horizontal runs them down the plot and out from its left edge.
+        ''' </summary>
+        Private Sub DrawLine(ByRef g As Graphics, ByVal ChartRectangle As Rectangle, ByVal LineChart As ChartBaseProperties, ByVal TimeChunks() As TimeChunkProperties, ByVal LineColor As Color)
+
+            Dim lPen As New Pen(LineColor, LineChart.LineWidth)
+            Dim sBrush As New SolidBrush(Color.Black)
+            Dim vFont As New Font("ariel", 8, System.Drawing.FontStyle.Regular)
+            Dim LastPoint, ThisPoint As PointF
+            Dim Share, Slot As Single
+            If LineChart.LineType = baseProperties.BarTypes.Vertical Then
+                Slot = CSng(ChartRectangle.Width / LineChart.BarTicks)
+            Else
+                Slot = CSng(ChartRectangle.Height / LineChart.BarTicks)
+            End If
+            For i As Integer = 0 To TimeChunks.Length - 1
+                Share = CSng(TimeChunks(i).Value / LineChart.Max)
+                If LineChart.LineType = baseProperties.BarTypes.Vertical Then
+                    ThisPoint = New PointF(ChartRectangle.Left + Slot * (i + 0.5F), ChartRectangle.Bottom - ChartRectangle.Height * Share)
+                Else
+                    ThisPoint = New PointF(ChartRectangle.Left + ChartRectangle.Width * Share, ChartRectangle.Top + Slot * (i + 0.5F))
+                End If
+                If i > 0 Then g.DrawLine(lPen, LastPoint, ThisPoint)
+                ' Values are written just above and to the right of their point.
+                If LineChart.ShowValues = True Then
+                    g.DrawString(TimeChunks(i).Value.ToString, vFont, sBrush, ThisPoint.X + 2, ThisPoint.Y - 12)
+                End If
+                LastPoint = ThisPoint
+            Next
+            lPen.Dispose()
+            sBrush.Dispose()
+            vFont.Dispose()
+        End Sub
 
     End Class
 
