@@ -57,14 +57,13 @@ Public Class BarChunkCollection
     End Function
     ''' <summary>
     ''' Copies the bar field by field into a new unbound object, so the array never shares an
-    ''' instance with the caller. Min is replaced whenever it is still 0, so the first bar always
-    ''' sets it.
+    ''' instance with the caller. The first bar sets Min, and a lower one replaces it.
     ''' </summary>
     Friend Function Add(ByVal BarChunk As BarChunkProperties) As Integer
         localBase.BarTicks += 1
         localBase.Total += BarChunk.Value
         If BarChunk.Value > localBase.Max Then localBase.Max = BarChunk.Value
-        If BarChunk.Value < localBase.Min Or localBase.Min = 0 Then localBase.Min = BarChunk.Value
+        If BarChunk.Value < localBase.Min Or bcArray Is Nothing Then localBase.Min = BarChunk.Value
 
         Dim TempChunk As New BarChunkProperties(Nothing)
         With TempChunk
@@ -87,7 +86,7 @@ Public Class BarChunkCollection
         ' becomes length 3.
         ReDim Preserve bcArray(ArrayIndex)
         bcArray(ArrayIndex) = TempChunk
-        lCount = ArrayIndex
+        lCount = bcArray.Length
         TempChunk = Nothing
         Return bcArray.Length
     End Function

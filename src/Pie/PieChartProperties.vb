@@ -116,7 +116,7 @@ L0:
             End If
             ReDim Preserve pcArray(lBound)
             pcArray(lBound) = pieChunk
-            lCount = lBound
+            lCount = pcArray.Length
             Return pcArray.Length
 L0:
             Trace.WriteLine("Failed to init Graphing")

@@ -333,7 +333,7 @@ Namespace TimeLine
                 For Each tc As TimeChunkProperties In Line
                     LineChart.Total += CLng(tc.Value)
                     If tc.Value > LineChart.Max Then LineChart.Max = CLng(tc.Value)
-                    If tc.Value < LineChart.Min Or LineChart.Min = 0 Then LineChart.Min = CLng(tc.Value)
+                    If tc.Value < LineChart.Min Or tc Is Lines(0)(0) Then LineChart.Min = CLng(tc.Value)
                 Next
             Next
 
