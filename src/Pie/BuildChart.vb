@@ -15,13 +15,16 @@ Namespace Pie
             Dim LWidth As System.Drawing.Rectangle
             Dim Bmap As System.Drawing.Bitmap
             ' Bitmap size is the pie size plus room for the legend. A legend beside the pie adds
-            ' 300 by 50. A legend below adds 195 wide and KeyFontSize + 15 high per slice, so a
-            ' 100x100 pie with 4 slices at size 8 gives 295 by 192. No legend adds 25 by 100.
+            ' 300 by 50, and is taller still past seven slices: its rows start at y 25, 15 px
+            ' apart, and the key box reaches y 45 + 15 per slice. A legend below adds 195 wide and
+            ' 58 high, for the title band and the 20 pixel gap above the legend and the key box's
+            ' margin, plus KeyFontSize + 15 high per slice, so a 100x100 pie with 4 slices at size
+            ' 8 gives 295 by 250. No legend adds 25 by 100.
             If PieChart.DisplayKey Then
                 If PieChart.KeyLocation = baseProperties.Location.Right Then
-                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 300, Integer), CType(PieChart.Height + 50, Integer), Imaging.PixelFormat.Format24bppRgb)
+                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 300, Integer), CType(Math.Max(PieChart.Height + 50, 46 + PiePieces.Length * 15), Integer), Imaging.PixelFormat.Format24bppRgb)
                 ElseIf PieChart.KeyLocation = baseProperties.Location.bottom Then
-                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 195, Integer), CType(PieChart.Height + (PiePieces.Length * (PieChart.KeyFontSize + 15)), Integer), Imaging.PixelFormat.Format24bppRgb)
+                    Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 195, Integer), CType(PieChart.Height + 58 + (PiePieces.Length * (PieChart.KeyFontSize + 15)), Integer), Imaging.PixelFormat.Format24bppRgb)
                 End If
             Else
                 Bmap = New System.Drawing.Bitmap(CType(PieChart.Width + 25, Integer), CType(PieChart.Height + 100, Integer), Imaging.PixelFormat.Format24bppRgb)
@@ -92,7 +95,7 @@ Namespace Pie
                 End If
                 If PieChart.DisplayKey Then
                     Dim hfont As New System.Drawing.Font(PieChart.KeyFontName, PieChart.KeyFontSize, cx.FontStyle)
-                    If Len(cx.KeyName) > MaxLength Then MaxLength = Len(cx.KeyName)
+                    If Len(cx.Percent & "% " & cx.KeyName) > MaxLength Then MaxLength = Len(cx.Percent & "% " & cx.KeyName)
                     If PieChart.KeyLocation = baseProperties.Location.Right Then
                         p.Width = 1
                         ' sb still holds the slice color here, so the swatch matches the slice; it
@@ -110,6 +113,7 @@ Namespace Pie
                         sb.Color = Drawing.Color.Black
                         Canvas.DrawString(cx.Percent & "% " & cx.KeyName, hfont, sb, 15, PieChart.Height + YPos + 20)
                     End If
+                    hfont.Dispose()
                     ' Each legend line sits 15 pixels below the previous one; YPos ends at 25 + 15
                     ' per slice, and the key box uses that as its height.
                     YPos += 15
@@ -120,12 +124,13 @@ Namespace Pie
                 p.Width = 1
                 p.Color = System.Drawing.Color.Black
                 If PieChart.KeyLocation = baseProperties.Location.Right Then
-                    ' Box width estimates text as 0.9 × KeyFontSize pixels per character of the
-                    ' longest KeyName; 10 characters at size 8 give 72 pixels.
-                    RS2 = New System.Drawing.Rectangle(CType(PieChart.Width + 20, Integer), 20, CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
+                    ' Box width is 15 pixels for the swatch, then estimates text as 0.9 ×
+                    ' KeyFontSize pixels per character of the longest entry, percent included;
+                    ' 10 characters at size 8 give 15 + 72 pixels.
+                    RS2 = New System.Drawing.Rectangle(CType(PieChart.Width + 20, Integer), 20, 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
                     LWidth = RS2
                 ElseIf PieChart.KeyLocation = baseProperties.Location.bottom Then
-                    RS2 = New System.Drawing.Rectangle(0, CType(PieChart.Height + 32, Integer), CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
+                    RS2 = New System.Drawing.Rectangle(0, CType(PieChart.Height + 32, Integer), 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
                     LWidth = RS2
                 End If
                 Canvas.DrawRectangle(p, LWidth)
