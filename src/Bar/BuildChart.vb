@@ -2,8 +2,9 @@
 ' the canvas for the key and fills in the statistics if needed. It then calls a background routine
 ' that rounds Max through getMathInfo, draws labelled gridlines and returns the plot rectangle.
 ' The matching bar routine scales each bar against that rounded Max inside the rectangle, and a
-' key routine places colour swatches beside or below it. Max and each bar's Height and Width are
-' written back into the caller's objects during a draw.
+' key routine places colour swatches beside or below it. Each bar's Height and Width are written
+' back into the caller's objects during a draw; Max is rounded for the draw alone, so a redraw
+' keeps the scale.
 Imports Graphing.baseProperties
 Imports System.Drawing
 Imports System.Drawing.Imaging
@@ -55,9 +56,10 @@ Public Class BuildChart
             For Each bc In BarLine
                 BarChart.Total += bc.Value
                 If bc.Value > BarChart.Max Then BarChart.Max = bc.Value
-                If bc.Value < BarChart.Min Or BarChart.Min = 0 Then BarChart.Min = bc.Value
+                If bc.Value < BarChart.Min Or bc Is BarLine(0) Then BarChart.Min = bc.Value
             Next
         End If
+        Dim DataMax As Long = BarChart.Max
         Dim g As System.Drawing.Graphics
         g = Graphics.FromImage(theBitmap)
         g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
@@ -83,6 +85,8 @@ Public Class BuildChart
                 BuildBottomKey(g, chartRect, BarLine, BarChart, chartHeight)
             End If
         End If
+        g.Dispose()
+        BarChart.Max = DataMax
         Return theBitmap
 
     End Function
@@ -139,6 +143,9 @@ Public Class BuildChart
             g.DrawString(bc.KeyName, New Font(BarChart.KeyFontName, 8, bc.FontStyle), kColor, x + 12, y - 1)
             y += BarChart.KeyFontSize + 10
         Next
+        cPen.Dispose()
+        kColor.Dispose()
+        sf.Dispose()
 
     End Sub
     Protected Friend Sub BuildBottomKey(ByRef g As System.Drawing.Graphics, ByVal ChartRectangle As Rectangle, ByVal BarLine() As BarChunkProperties, ByVal BarChart As ChartBaseProperties, ByVal imgHeight As Integer)
@@ -180,6 +187,9 @@ Public Class BuildChart
             g.DrawString(bc.KeyName, New Font(BarChart.KeyFontName, 8, bc.FontStyle), kColor, x + 12, y - 1)
             y += BarChart.KeyFontSize + 10
         Next
+        cPen.Dispose()
+        kColor.Dispose()
+        sf.Dispose()
 
     End Sub
     Protected Sub DrawVerticalBars(ByVal ChartRectangle As Rectangle, ByVal BarChart As ChartBaseProperties, ByVal BarLine() As BarChunkProperties, ByRef g As System.Drawing.Graphics)
@@ -386,8 +396,10 @@ Public Class BuildChart
                     .Max += 5
                     ' Math.Round sends halves to even, so 100 becomes 200 while 200 stays 200. A
                     ' Max below 0 or above 9,999,999,999,999 matches no case and leaves Max,
-                    ' Divisor and Multiplier unchanged.
+                    ' Divisor and Multiplier unchanged. A Max of 0, all values 0 or below, takes a
+                    ' scale of 10, as the charts divide by it.
                     .Max = System.Math.Round(.Max / 10) * 10
+                    If .Max = 0 Then .Max = 10
                 Case 100 To 999
                     .Divisor = 10
                     .Multiplier = "10"
