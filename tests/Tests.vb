@@ -37,6 +37,7 @@ Module Tests
         Dim chart As Bar.BarChunkCollection = Bars({60, 73, 25, 42})
         chart.ChartBaseProperties.Title = "Sales"
         chart.ChartBaseProperties.DisplayKey = True
+        Check(chart.Count = 4, "Count " & chart.Count & " after four bars")
         Dim bmp As Bitmap = CType(chart.Draw(), Bitmap)
         Size(bmp, 450, 286)
         For i As Integer = 0 To 3
@@ -52,10 +53,12 @@ Module Tests
         Decoded(stream, ImageFormat.Gif, 300, 250)
     End Sub
 
-    ' The 100 by 100 pie sits at 6, 26; slices sweep clockwise from the top.
+    ' The 100 by 100 pie sits at 6, 26; slices sweep clockwise from the top. Legend rows are
+    ' 15 px apart from y 25 on the right, or from y 145 below the pie.
     Sub PieToImage()
-        Dim chart As Pie.PieChunkCollection = Slices()
+        Dim chart As Pie.PieChunkCollection = Slices({40, 25, 20, 15})
         chart.ChartBaseProperties.DisplayKey = True
+        Check(chart.Count = 4, "Count " & chart.Count & " after four slices")
         Dim bmp As Bitmap = CType(chart.Draw(), Bitmap)
         Size(bmp, 400, 150)
         Dim middles() As Double = {-18, 99, 180, 243}
@@ -64,15 +67,20 @@ Module Tests
             Colour(bmp, CInt(56 + 30 * Math.Cos(angle)), CInt(76 + 30 * Math.Sin(angle)), Palette(i))
         Next
         Colour(bmp, 130, 31, Palette(0))
+        chart.ChartBaseProperties.KeyLocation = Location.bottom
+        Colour(CType(chart.Draw(), Bitmap), 10, 196, Palette(3))
+        chart = Slices({10, 10, 10, 10, 10, 10, 10, 10, 10, 10})
+        chart.ChartBaseProperties.DisplayKey = True
+        Colour(CType(chart.Draw(), Bitmap), 130, 166, Palette(1))
     End Sub
 
     Sub PieToJpegStream()
-        Dim chart As Pie.PieChunkCollection = Slices()
+        Dim chart As Pie.PieChunkCollection = Slices({40, 25, 20, 15})
         chart.ChartBaseProperties.DisplayKey = True
         chart.ChartBaseProperties.KeyLocation = Location.bottom
         Dim stream As New MemoryStream
         Check(chart.Draw(stream) Is Nothing, "Draw(stream) returned an image")
-        Decoded(stream, ImageFormat.Jpeg, 295, 192)
+        Decoded(stream, ImageFormat.Jpeg, 295, 250)
     End Sub
 
     ' Max 47 rounds to 50; points sit at x 46, 98, 150, 202 and 254 and y 239 - 229 * value / 50.
@@ -125,11 +133,12 @@ Module Tests
         chart.ChartBaseProperties.BarType = BarTypes.Horizontal
         chart.ChartBaseProperties.DisplayKey = True
         Size(chart.Draw(), 450, 286)
-        Size(Slices().Draw(), 125, 200)
+        Size(Slices({40, 25, 20, 15}).Draw(), 125, 200)
     End Sub
 
     ' 80 stays 80, so it meets the top gridline at y 10 and 40 rises halfway, to y 124.
-    ' 456 takes the hundreds branch and rounds to 500, so its top stops at y 30.
+    ' 456 takes the hundreds branch and rounds to 500, so its top stops at y 30. Bars of 0 draw
+    ' on a scale of 10, as do time lines.
     Sub BarScale()
         Dim bmp As Bitmap = CType(Bars({80, 40}).Draw(), Bitmap)
         Colour(bmp, 79, 12, Palette(0))
@@ -138,6 +147,8 @@ Module Tests
         bmp = CType(Bars({456}).Draw(), Bitmap)
         Colour(bmp, 100, 34, Palette(0))
         Background(bmp, 100, 26)
+        Size(Bars({0, 0}).Draw(), 300, 250)
+        Size(Sites({{0, 0}}).Draw(), 300, 250)
     End Sub
 
     Sub BarStatisticsInDraw()
@@ -189,13 +200,12 @@ Module Tests
         Return chart
     End Function
 
-    Private Function Slices() As Pie.PieChunkCollection
+    Private Function Slices(ByVal percents() As Integer) As Pie.PieChunkCollection
         Dim chart As New Pie.PieChunkCollection
-        Dim percents() As Integer = {40, 25, 20, 15}
-        For i As Integer = 0 To 3
+        For i As Integer = 0 To percents.Length - 1
             chart.PiePiece.KeyName = "Slice " & i
             chart.PiePiece.Percent = percents(i)
-            chart.PiePiece.Color = Palette(i)
+            chart.PiePiece.Color = Palette(i Mod 4)
             chart.PiePiece.Add()
         Next
         Return chart
