@@ -95,7 +95,8 @@ Namespace Pie
                 End If
                 If PieChart.DisplayKey Then
                     Dim hfont As New System.Drawing.Font(PieChart.KeyFontName, PieChart.KeyFontSize, cx.FontStyle)
-                    If Len(cx.Percent & "% " & cx.KeyName) > MaxLength Then MaxLength = Len(cx.Percent & "% " & cx.KeyName)
+                    Dim Entry As String = cx.Percent & "% " & cx.KeyName
+                    If Len(Entry) > MaxLength Then MaxLength = Len(Entry)
                     If PieChart.KeyLocation = baseProperties.Location.Right Then
                         p.Width = 1
                         ' sb still holds the slice color here, so the swatch matches the slice; it
@@ -104,14 +105,14 @@ Namespace Pie
                         p.Color = System.Drawing.Color.Black
                         Canvas.DrawRectangle(p, PieChart.Width + 25, YPos + 1, 10, 10)
                         sb.Color = Drawing.Color.Black
-                        Canvas.DrawString(cx.Percent & "% " & cx.KeyName, hfont, sb, PieChart.Width + 35, YPos)
+                        Canvas.DrawString(Entry, hfont, sb, PieChart.Width + 35, YPos)
                     ElseIf PieChart.KeyLocation = baseProperties.Location.bottom Then
                         p.Width = 1
                         Canvas.FillRectangle(sb, 5, PieChart.Height + YPos + 21, 10, 10)
                         p.Color = System.Drawing.Color.Black
                         Canvas.DrawRectangle(p, 5, PieChart.Height + YPos + 21, 10, 10)
                         sb.Color = Drawing.Color.Black
-                        Canvas.DrawString(cx.Percent & "% " & cx.KeyName, hfont, sb, 15, PieChart.Height + YPos + 20)
+                        Canvas.DrawString(Entry, hfont, sb, 15, PieChart.Height + YPos + 20)
                     End If
                     hfont.Dispose()
                     ' Each legend line sits 15 pixels below the previous one; YPos ends at 25 + 15
