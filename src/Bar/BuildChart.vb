@@ -246,16 +246,15 @@ Public Class BuildChart
         sf.Dispose()
     End Sub
     ''' <summary>
-    ''' The rectangle takes BackTop as its x and BackLeft as its y, so at 300 by 250 it is 20, 10,
-    ''' 260, 229, ending at x 280 and y 239.
+    ''' At 300 by 250 the rectangle is 20, 10, 260, 229, ending at x 280 and y 239.
     ''' </summary>
     Protected Friend Function VerticalBackGround(ByRef g As System.Drawing.Graphics, ByVal gWidth As Single, ByVal gHeight As Single, ByRef steps As Single, ByRef BarChart As ChartBaseProperties) As Rectangle
         Dim BackHeight, BackWidth As Integer
         Dim iCount As Integer
         Dim LineCount As Integer = 0
         Dim denomination As String = ""
-        Dim BackTop As Single = 20.0F
-        Dim BackLeft As Single = 10.0F
+        Dim BackLeft As Single = 20.0F
+        Dim BackTop As Single = 10.0F
         Dim BackRight As Single = gWidth - 23
         Dim BackBottom As Single = 0
         Dim Pen As New Pen(Color.Black)
@@ -267,7 +266,7 @@ Public Class BuildChart
         '=================================
         BackHeight = gHeight - 21
         BackWidth = gWidth - 40
-        Dim ChartRectangle As New Rectangle(BackTop, BackLeft, BackWidth, BackHeight)
+        Dim ChartRectangle As New Rectangle(BackLeft, BackTop, BackWidth, BackHeight)
         ' The ByRef steps hands the caller the spacing: one tenth of the plot height, 22.9 px at
         ' the default size.
         steps = BackHeight / 10
@@ -280,7 +279,7 @@ Public Class BuildChart
         ' At the default size the step rounds to 23, so ten lines fall at y 10, 33, …, 217. They
         ' are labelled from Max down by Max/10, starting black and alternating with grey. A bar of
         ' 72 under Max 80 rises to y 33, meeting the second line.
-        For iCount = CInt(BackLeft) To BackHeight Step CInt(steps)
+        For iCount = CInt(BackTop) To BackHeight Step CInt(steps)
             If LineCount Mod 2 = 0 Then
                 Pen.Width = 1
                 Pen.Color = Color.Black
@@ -288,14 +287,13 @@ Public Class BuildChart
                 Pen.Width = 1
                 Pen.Color = Color.LightGray
             End If
-            BackLeft = CInt(iCount)
-            BackBottom = CInt(iCount)
-            denomination = CurrentMax.ToString
+            BackTop = iCount
+            BackBottom = iCount
             ' Labels are divided by Divisor and rounded: for Max 500 and Divisor 10 they read 50,
             ' 45, 40 and so on.
             denomination = (System.Math.Round(CurrentMax / BarChart.Divisor)).ToString
-            g.DrawString(denomination, New Font("ariel", 8, System.Drawing.FontStyle.Regular), sBrush, 0, BackLeft - 5)
-            g.DrawLine(Pen, BackTop + 3, BackLeft, BackRight, BackBottom)
+            g.DrawString(denomination, New Font("ariel", 8, System.Drawing.FontStyle.Regular), sBrush, 0, BackTop - 5)
+            g.DrawLine(Pen, BackLeft + 3, BackTop, BackRight, BackBottom)
             LineCount += 1
             CurrentMax -= VerticalTickValue
             If LineCount > 5000 Then Exit For
@@ -321,8 +319,8 @@ Public Class BuildChart
         Dim iCount As Integer
         Dim LineCount As Integer = 0
         Dim denomination As String = ""
-        Dim BackTop As Single = 20.0F
-        Dim BackLeft As Single = 12.0F
+        Dim BackLeft As Single = 20.0F
+        Dim BackTop As Single = 12.0F
         Dim BackRight As Single = gWidth - 23
         Dim BackBottom As Single = 0
         Dim Pen As New Pen(Color.Black)
@@ -338,7 +336,7 @@ Public Class BuildChart
         Dim CurrentMax As Long = 0
         BackHeight = gHeight - 21
         BackWidth = gWidth - 40
-        Dim ChartRectangle As New Rectangle(BackTop, BackLeft, BackWidth, BackHeight)
+        Dim ChartRectangle As New Rectangle(BackLeft, BackTop, BackWidth, BackHeight)
         steps = (ChartRectangle.Width / MaxBars)
         getMathInfo(BarChart)
         Dim HorizontalTickValue As Long = BarChart.Max / 10
@@ -352,20 +350,19 @@ Public Class BuildChart
                 Pen.Width = 1
                 Pen.Color = Color.Black
             End If
-            BackTop = CInt(iCount)
-            BackRight = CInt(iCount)
+            BackLeft = iCount
+            BackRight = iCount
             CurrentMax += HorizontalTickValue
-            denomination = CurrentMax.ToString
             denomination = (System.Math.Round(CurrentMax / BarChart.Divisor)).ToString
             ' Labels sit along the top at y 0, moved left 4 px for one character and 8 px
             ' otherwise to roughly centre them on their line.
             If denomination.Length = 1 Then
-                NewLeft = BackTop - 4
+                NewLeft = BackLeft - 4
             Else
-                NewLeft = BackTop - 8
+                NewLeft = BackLeft - 8
             End If
             g.DrawString(denomination, New Font("ariel", 8, System.Drawing.FontStyle.Regular), sBrush, NewLeft, 0)
-            g.DrawLine(Pen, BackTop, BackLeft, BackRight, BackHeight + BackLeft)
+            g.DrawLine(Pen, BackLeft, BackTop, BackRight, BackHeight + BackTop)
             LineCount += 1
             If LineCount > 5000 Then Exit For
         Next
