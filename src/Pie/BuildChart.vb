@@ -1,8 +1,8 @@
 ' Renders a pie chart onto a new bitmap from the chart settings and slice list, or saves that
 ' bitmap as a JPEG to a stream. The first Draw sizes the bitmap for the legend layout. It then
 ' draws title, shadow, outline and box before the slices, so the slices paint over them. Each
-' legend entry is drawn in the same loop as its slice. Any error in a Draw jumps to L0, writes a
-' trace line and returns Nothing.
+' legend entry is drawn in the same loop as its slice. Any error in a Draw jumps to
+' ErrorHandler, writes a trace line and returns Nothing.
 Option Strict On
 Imports System.Drawing
 Namespace Pie
@@ -10,9 +10,8 @@ Namespace Pie
         Public Sub New()
         End Sub
         Public Function Draw(ByVal PieChart As ChartBaseProperties, ByVal PiePieces() As PieChunkProperties) As System.Drawing.Image
-            On Error GoTo L0
-            Dim RS2 As System.Drawing.Rectangle
-            Dim LWidth As System.Drawing.Rectangle
+            On Error GoTo ErrorHandler
+            Dim KeyRectangle As System.Drawing.Rectangle
             Dim Bmap As System.Drawing.Bitmap
             ' Bitmap size is the pie size plus room for the legend. A legend beside the pie adds
             ' 300 by 50, and is taller still past seven slices: its rows start at y 25, 15 px
@@ -33,17 +32,17 @@ Namespace Pie
 
             ' GDI+ measures angles clockwise from the positive x axis, so -90 starts the first
             ' slice at the top of the pie.
-            Dim lPercThisStart As Single = -90
-            Dim lPercThisEnd As Single = 0
+            Dim StartAngle As Single = -90
+            Dim SweepAngle As Single = 0
 
             Dim sb As New System.Drawing.SolidBrush(PieChart.TitleColor)
             Dim p As New System.Drawing.Pen(Drawing.Color.Black, 2)
-            Dim XFast As Single = 1
-            Dim YFast As Single = 1
-            ' RS1 bounds the pie below the 25 pixel title band; RSF is the shadow ellipse, 2
-            ' pixels right of and 3 pixels above it.
-            Dim RS1 As New System.Drawing.Rectangle(CType(XFast + 5, Integer), CType(YFast + 25, Integer), CType(PieChart.Width, Integer), CType(PieChart.Height, Integer))
-            Dim RSF As New System.Drawing.RectangleF(XFast + 7, YFast + 22, PieChart.Width, PieChart.Height)
+            Dim XOffset As Single = 1
+            Dim YOffset As Single = 1
+            ' PieRectangle bounds the pie below the 25 pixel title band; ShadowRectangle is the
+            ' shadow ellipse, 2 pixels right of and 3 pixels above it.
+            Dim PieRectangle As New System.Drawing.Rectangle(CType(XOffset + 5, Integer), CType(YOffset + 25, Integer), CType(PieChart.Width, Integer), CType(PieChart.Height, Integer))
+            Dim ShadowRectangle As New System.Drawing.RectangleF(XOffset + 7, YOffset + 22, PieChart.Width, PieChart.Height)
             Dim YPos As Integer = 25
             Dim MaxLength As Integer = 0
             Canvas.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
@@ -66,12 +65,12 @@ Namespace Pie
             ' edge.
             If PieChart.shadow Then
                 sb.Color = System.Drawing.Color.LightGray
-                Canvas.FillEllipse(sb, RSF)
+                Canvas.FillEllipse(sb, ShadowRectangle)
             End If
             ' The 2 pixel whole-pie outline is drawn only when slices are not outlined one by one,
             ' since their outlines already trace the rim.
             If (PieChart.OutlinePie And Not PieChart.OutlinePiePieces) Then
-                Canvas.DrawEllipse(p, RS1)
+                Canvas.DrawEllipse(p, PieRectangle)
             End If
             If PieChart.BoxAroundPie Then
                 Dim RS As New System.Drawing.Rectangle(0, 20, CType(PieChart.Width + 12, Integer), CType(PieChart.Height + 12, Integer))
@@ -85,12 +84,12 @@ Namespace Pie
                 ' Sweep in degrees, added to the start angle after drawing so the next slice
                 ' begins where this one ends; if Percent values sum below 100, the rest of the
                 ' circle is left showing the background or shadow.
-                lPercThisEnd = CType(360 * (cx.Percent / 100), Single)
-                Canvas.FillPie(sb, RS1, lPercThisStart, lPercThisEnd)
+                SweepAngle = CType(360 * (cx.Percent / 100), Single)
+                Canvas.FillPie(sb, PieRectangle, StartAngle, SweepAngle)
                 If PieChart.OutlinePiePieces Then
                     p.Color = System.Drawing.Color.Black
                     p.Width = 1
-                    Canvas.DrawPie(p, RS1, lPercThisStart, lPercThisEnd)
+                    Canvas.DrawPie(p, PieRectangle, StartAngle, SweepAngle)
                     p.Color = cx.Color
                 End If
                 If PieChart.DisplayKey Then
@@ -119,7 +118,7 @@ Namespace Pie
                     ' per slice, and the key box uses that as its height.
                     YPos += 15
                 End If
-                lPercThisStart += lPercThisEnd
+                StartAngle += SweepAngle
             Next
             If PieChart.DisplayKey And PieChart.BoxAroundKey Then
                 p.Width = 1
@@ -128,21 +127,18 @@ Namespace Pie
                     ' Box width is 15 pixels for the swatch, then estimates text as 0.9 ×
                     ' KeyFontSize pixels per character of the longest entry, percent included;
                     ' 10 characters at size 8 give 15 + 72 pixels.
-                    RS2 = New System.Drawing.Rectangle(CType(PieChart.Width + 20, Integer), 20, 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
-                    LWidth = RS2
+                    KeyRectangle = New System.Drawing.Rectangle(CType(PieChart.Width + 20, Integer), 20, 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
                 ElseIf PieChart.KeyLocation = baseProperties.Location.bottom Then
-                    RS2 = New System.Drawing.Rectangle(0, CType(PieChart.Height + 32, Integer), 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
-                    LWidth = RS2
+                    KeyRectangle = New System.Drawing.Rectangle(0, CType(PieChart.Height + 32, Integer), 15 + CInt(MaxLength * PieChart.KeyFontSize * 0.9), YPos)
                 End If
-                Canvas.DrawRectangle(p, LWidth)
-                LWidth = New System.Drawing.Rectangle
+                Canvas.DrawRectangle(p, KeyRectangle)
             End If
             ' The bitmap itself is returned undisposed, so the caller owns it.
             Canvas.Dispose()
             sb.Dispose()
             p.Dispose()
             Return Bmap
-L0:
+ErrorHandler:
             Trace.WriteLine("Failed to init Graph")
         End Function
         ''' <summary>
@@ -150,7 +146,7 @@ L0:
         ''' return value is set, so the caller gets Nothing and reads the image from the stream.
         ''' </summary>
         Public Function Draw(ByVal PieChart As ChartBaseProperties, ByVal PiePieces() As PieChunkProperties, ByVal retStream As IO.Stream) As Object
-            On Error GoTo L0
+            On Error GoTo ErrorHandler
             Dim Bmap As Bitmap
             Bmap = CType(Draw(PieChart, PiePieces), System.Drawing.Bitmap)
 
@@ -158,7 +154,7 @@ L0:
 
             Bmap.Dispose()
             Exit Function
-L0:
+ErrorHandler:
             Trace.WriteLine("Failed to init Graph")
         End Function
     End Class

@@ -95,11 +95,11 @@ Namespace Pie
 #Region " public methods "
 
         Friend Function Add() As Integer
-            On Error GoTo L0
+            On Error GoTo ErrorHandler
             Add(PiePiece)
             PiePiece = New PieChunkProperties(Me)
             Exit Function
-L0:
+ErrorHandler:
             Trace.WriteLine("Failed to init Graphing")
         End Function
         ''' <summary>
@@ -107,7 +107,7 @@ L0:
         ''' empty, lBound is 0 and the returned length is 1.
         ''' </summary>
         Friend Function Add(ByVal pieChunk As PieChunkProperties) As Integer
-            On Error GoTo L0
+            On Error GoTo ErrorHandler
             Dim lBound As Integer
             If pcArray Is Nothing Then
                 lBound = 0
@@ -118,7 +118,7 @@ L0:
             pcArray(lBound) = pieChunk
             lCount = pcArray.Length
             Return pcArray.Length
-L0:
+ErrorHandler:
             Trace.WriteLine("Failed to init Graphing")
         End Function
 
