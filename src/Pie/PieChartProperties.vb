@@ -104,18 +104,18 @@ ErrorHandler:
         End Function
         ''' <summary>
         ''' Grows the array by one with ReDim Preserve and stores the slice itself, not a copy; from
-        ''' empty, lBound is 0 and the returned length is 1.
+        ''' empty, ArrayIndex is 0 and the returned length is 1.
         ''' </summary>
         Friend Function Add(ByVal pieChunk As PieChunkProperties) As Integer
             On Error GoTo ErrorHandler
-            Dim lBound As Integer
+            Dim ArrayIndex As Integer
             If pcArray Is Nothing Then
-                lBound = 0
+                ArrayIndex = 0
             Else
-                lBound = pcArray.Length
+                ArrayIndex = pcArray.Length
             End If
-            ReDim Preserve pcArray(lBound)
-            pcArray(lBound) = pieChunk
+            ReDim Preserve pcArray(ArrayIndex)
+            pcArray(ArrayIndex) = pieChunk
             lCount = pcArray.Length
             Return pcArray.Length
 ErrorHandler:

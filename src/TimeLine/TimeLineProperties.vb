@@ -130,17 +130,17 @@ Namespace TimeLine
                 .KeyName = oTimeChunk.KeyName
                 .Value = oTimeChunk.Value
             End With
-            Dim lBound As Integer
+            Dim ArrayIndex As Integer
             If tcArray Is Nothing Then
-                lBound = 0
+                ArrayIndex = 0
             Else
-                lBound = tcArray.Length
+                ArrayIndex = tcArray.Length
             End If
 
-            ' With 3 stored chunks, lBound is 3 and the array grows to 4 slots, the new chunk
+            ' With 3 stored chunks, ArrayIndex is 3 and the array grows to 4 slots, the new chunk
             ' going last.
-            ReDim Preserve tcArray(lBound)
-            tcArray(lBound) = TimeChunk
+            ReDim Preserve tcArray(ArrayIndex)
+            tcArray(ArrayIndex) = TimeChunk
             TimeChunk = Nothing
             Return tcArray.Length
         End Function
@@ -230,14 +230,14 @@ Namespace TimeLine
         ''' old reference still reach the stored line.
         ''' </summary>
         Friend Function Add(ByVal oTimeChunks As TimeLine) As Object
-            Dim lBound As Integer
+            Dim ArrayIndex As Integer
             If tlArray Is Nothing Then
-                lBound = 0
+                ArrayIndex = 0
             Else
-                lBound = tlArray.Length
+                ArrayIndex = tlArray.Length
             End If
-            ReDim Preserve tlArray(lBound)
-            tlArray(lBound) = oTimeChunks
+            ReDim Preserve tlArray(ArrayIndex)
+            tlArray(ArrayIndex) = oTimeChunks
             Return tlArray.Length
         End Function
 
