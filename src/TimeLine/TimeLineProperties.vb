@@ -37,7 +37,7 @@ Namespace TimeLine
         Friend ValueTicks As Integer = 0
         Friend BarTicks As Integer = 0
         Friend Divisor As Long = 0
-        Friend Multiplier As String = CType(0, String)
+        Friend Multiplier As String = "0"
         Public LineWidth As Integer = 1
 
     End Class
@@ -229,7 +229,7 @@ Namespace TimeLine
         ''' Unlike the chunk Add, this stores the TimeLine itself, so chunks later added through an
         ''' old reference still reach the stored line.
         ''' </summary>
-        Friend Function Add(ByVal oTimeChunks As TimeLine) As Object
+        Friend Function Add(ByVal oTimeLine As TimeLine) As Object
             Dim ArrayIndex As Integer
             If tlArray Is Nothing Then
                 ArrayIndex = 0
@@ -237,7 +237,7 @@ Namespace TimeLine
                 ArrayIndex = tlArray.Length
             End If
             ReDim Preserve tlArray(ArrayIndex)
-            tlArray(ArrayIndex) = oTimeChunks
+            tlArray(ArrayIndex) = oTimeLine
             Return tlArray.Length
         End Function
 

@@ -1,7 +1,7 @@
 ' Fields every chart piece shares: its value, key label and key font style.
 Namespace baseProperties
 Public MustInherit Class BaseChunk
-    Public Value As Decimal = CDec(0.0)
+    Public Value As Decimal = 0
     Public KeyName As String = ""
     Public FontStyle As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular
 End Class
